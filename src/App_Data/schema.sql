@@ -1,0 +1,2 @@
+CREATE TABLE PasswordLists (PasswordListID INTEGER PRIMARY KEY, Folder BIT);
+CREATE TABLE Users (UserID TEXT PRIMARY KEY, HP_PasswordListID INTEGER, SelectedNavTab INTEGER);
