@@ -7,6 +7,7 @@ Imports Telerik.Web.UI
 Namespace ASP
     Public Class navshell_aspx
         Inherits Global.navshell
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' These are shared by every instance. The first constructor call fills them, and later
