@@ -89,7 +89,7 @@ Public Class NavshellTests
         Assert.Contains("$find(""RadSplitter1"");", page)
         Assert.Contains("$find(""topLeftPane"");", page)
 
-        Dim script As String = Path.GetTempFileName() & ".js"
+        Dim script As String = Path.Combine(Path.GetTempPath(), "navshell.js")
         File.WriteAllText(script, Regex.Match(page, "<script type=""text/javascript"">\s*(function pageLoad\(\)[\s\S]*?)</script>").Groups(1).Value)
         Dim check As Process = Process.Start("node", "--check " & script)
         check.WaitForExit()
