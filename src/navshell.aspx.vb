@@ -30,10 +30,10 @@ Partial Public Class navshell
         If passwordListID = Nothing Or passwordListID = "0" Then
             isFolder = True
         Else
-            Dim _dataTable As DataTable = New DataTable()
+            Dim _dataTable As DataTable
             Dim Row As DataRow
 
-            _dataTable = PasswordList.QueryPasswordLists(New String() {Session("HP_PasswordListID").ToString()})
+            _dataTable = PasswordList.QueryPasswordLists(New String() {passwordListID.ToString()})
 
             ' The last row wins. If no rows come back, isFolder stays False. The Folder text must
             ' convert to Boolean.

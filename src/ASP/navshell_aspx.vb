@@ -41,8 +41,7 @@ Namespace ASP
         End Property
 
         Private Function BuildTitleControl() As HtmlTitle
-            Dim title As New HtmlTitle()
-            Return title
+            Return New HtmlTitle()
         End Function
 
         Private Function BuildLitHead() As System.Web.UI.WebControls.Literal
@@ -58,10 +57,8 @@ Namespace ASP
             Dim head As New HtmlHead("head")
             Dim parser As IParserAccessor = head
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "<script src=""/App_JScript/jquery-1.9.1.min.js"" type=""text/javascript""></script>" & vbCrLf & "    "))
-            Dim title As HtmlTitle = BuildTitleControl()
-            parser.AddParsedSubObject(title)
-            Dim headLiteral As System.Web.UI.WebControls.Literal = BuildLitHead()
-            parser.AddParsedSubObject(headLiteral)
+            parser.AddParsedSubObject(BuildTitleControl())
+            parser.AddParsedSubObject(BuildLitHead())
             ' Percentage heights resolve against their parents. html, body and form must be 100%
             ' high for the splitter's 100% to fill the window, and overflow is hidden so the page
             ' itself never scrolls.
@@ -119,8 +116,7 @@ Namespace ASP
             splitter.VisibleDuringInit = False
             Dim parser As IParserAccessor = splitter
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & vbTab & vbTab))
-            Dim pane As RadPane = BuildTopLeftPane()
-            parser.AddParsedSubObject(pane)
+            parser.AddParsedSubObject(BuildTopLeftPane())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & vbTab))
             Return splitter
         End Function
@@ -129,13 +125,10 @@ Namespace ASP
             Dim form As New HtmlForm()
             form1 = form
             form.ID = "form1"
-            Dim scriptManager As RadScriptManager = BuildRadScriptManager1()
             Dim parser As IParserAccessor = form
-            parser.AddParsedSubObject(scriptManager)
-            Dim ajaxManager As RadAjaxManager = BuildRadAjaxManager1()
-            parser.AddParsedSubObject(ajaxManager)
-            Dim splitter As RadSplitter = BuildRadSplitter1()
-            parser.AddParsedSubObject(splitter)
+            parser.AddParsedSubObject(BuildRadScriptManager1())
+            parser.AddParsedSubObject(BuildRadAjaxManager1())
+            parser.AddParsedSubObject(BuildRadSplitter1())
             ' RenderForm1 replaces normal child rendering and picks children by index: 0 script
             ' manager, 1 ajax manager, 2 splitter. The order of the AddParsedSubObject calls above
             ' must match.
@@ -231,11 +224,9 @@ Namespace ASP
             InitializeCulture()
             Dim parser As IParserAccessor = pageControl
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & vbCrLf & "<!DOCTYPE html PUBLIC ""-//W3C//DTD XHTML 1.0 Transitional//EN"" ""http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd"">" & vbCrLf & vbCrLf & "<html xmlns=""http://www.w3.org/1999/xhtml"">" & vbCrLf))
-            Dim head As HtmlHead = BuildHeadControl()
-            parser.AddParsedSubObject(head)
+            parser.AddParsedSubObject(BuildHeadControl())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "<body>" & vbCrLf & "    "))
-            Dim form As HtmlForm = BuildForm1()
-            parser.AddParsedSubObject(form)
+            parser.AddParsedSubObject(BuildForm1())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf))
         End Sub
 
