@@ -15,7 +15,7 @@ Namespace ASP
         ''' </summary>
         Private Shared initialized As Boolean
         Private Shared stringResource As Object
-        Private Shared fileDependencies As Object
+        Private Shared wrappedFileDependencies As Object
 
         Public Sub New()
             Me.AppRelativeVirtualPath = "~/navshell.aspx"
@@ -25,7 +25,7 @@ Namespace ASP
                 dependencies(0) = "~/navshell.aspx"
                 dependencies(1) = "~/navshell.aspx.vb"
                 ' A change to either listed file marks this page as out of date.
-                fileDependencies = GetWrappedFileDependencies(dependencies)
+                wrappedFileDependencies = GetWrappedFileDependencies(dependencies)
                 initialized = True
             End If
         End Sub
@@ -236,7 +236,7 @@ Namespace ASP
             ' WriteUTF8ResourceString offset is read from it.
             Me.SetStringResourcePointer(stringResource, 0)
             BuildControlTree(Me)
-            AddWrappedFileDependencies(fileDependencies)
+            AddWrappedFileDependencies(wrappedFileDependencies)
             ' Request validation applies to this page's form and query-string values.
             Request.ValidateInput()
         End Sub
